@@ -1,0 +1,7 @@
+Namespace _Apunte
+
+    ''' <summary>Preferencias del usuario de la sesión</summary>
+    Public Class cPreferenciasDeUsuario
+    End Class
+
+End Namespace
