@@ -90,8 +90,8 @@ Public Class WFCampoForm2Pdf
                 End If
             End If
 
-        Catch ex As Exception
-
+        Catch ex As Exception When Not TypeOf ex Is Threading.ThreadAbortException
+            TratarError("¬No se puede leer el fichero (motivo no especificado).")
         End Try
 
     End Sub
