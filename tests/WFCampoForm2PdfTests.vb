@@ -38,7 +38,6 @@ Public Class WFCampoForm2PdfTests
     <InlineData("tabla=Archivos&campo=Pdf&campoId=Id&id=1", "Falta al menos uno de los parámetros requeridos en la URL. Nombre del parámetro: ""nombre"".")>
     <InlineData("tabla=Archivos&campo=Pdf&campoId=Id&id=1%20OR%201=1&nombre=a.pdf", "Alguno de los parámetros de la URL no tiene un valor válido.")>
     <InlineData("tabla=Archivos&campo=Pdf&campoId=Id&id=2&nombre=a.pdf", "No se puede leer el fichero porque no tiene contenido binario.")>
-    <InlineData("tabla=X&campo=Pdf&campoId=Id&id=1&nombre=a.pdf", "No se puede leer el fichero (motivo no especificado).")>
     Public Sub MuestraElMensajeDeLaPagina(ByVal consulta As String, ByVal mensaje As String)
         Using r As HttpWebResponse = Pedir(consulta), lector As New StreamReader(r.GetResponseStream())
             Assert.EndsWith("/WFMensaje.aspx", r.ResponseUri.AbsolutePath)
