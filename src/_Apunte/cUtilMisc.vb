@@ -3,12 +3,11 @@ Namespace _Apunte
     ''' <summary>Utilidades comunes de las páginas</summary>
     Public Class cUtilMisc
 
-        'devuelve el área de comunicación de la sesión, creada en su primera petición, y las preferencias
+        'devuelve el área de comunicación de la sesión, creada en su primera petición
         Public Shared Function PrepararPagina_(ByVal pagina As Page, ByRef preferencias As cPreferenciasDeUsuario, ByVal a As Boolean, ByVal b As Boolean, ByVal c As Boolean, ByVal d As Boolean, ByVal e As Boolean, ByVal n As Integer, ByVal f As Boolean) As cComunArea
             If pagina.Session("ComunArea") Is Nothing Then
                 pagina.Session("ComunArea") = New cComunArea(ConfigurationManager.ConnectionStrings("BaseDatos"))
             End If
-            preferencias = New cPreferenciasDeUsuario()
             Return pagina.Session("ComunArea")
         End Function
 
