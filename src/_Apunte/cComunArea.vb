@@ -1,6 +1,6 @@
 Namespace _Apunte
 
-    ''' <summary>Área de comunicación de la sesión: base de datos y textos</summary>
+    ''' <summary>Área de comunicación de la página: base de datos y textos</summary>
     Public Class cComunArea
 
         Public BaseDatos As cBaseDatos

@@ -3,12 +3,9 @@ Namespace _Apunte
     ''' <summary>Utilidades comunes de las páginas</summary>
     Public Class cUtilMisc
 
-        'devuelve el área de comunicación de la sesión, creada en su primera petición
+        'devuelve el área de comunicación con la base de datos BaseDatos del Web.config
         Public Shared Function PrepararPagina_(ByVal pagina As Page, ByRef preferencias As cPreferenciasDeUsuario, ByVal a As Boolean, ByVal b As Boolean, ByVal c As Boolean, ByVal d As Boolean, ByVal e As Boolean, ByVal n As Integer, ByVal f As Boolean) As cComunArea
-            If pagina.Session("ComunArea") Is Nothing Then
-                pagina.Session("ComunArea") = New cComunArea(ConfigurationManager.ConnectionStrings("BaseDatos"))
-            End If
-            Return pagina.Session("ComunArea")
+            Return New cComunArea(ConfigurationManager.ConnectionStrings("BaseDatos"))
         End Function
 
         'guarda el mensaje en la sesión y lleva a la página WFMensaje, que lo muestra
